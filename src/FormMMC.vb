@@ -82,7 +82,7 @@ Public Class FormMMC
     Private Sub LinkLabel1_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles LinkLabel1.LinkClicked
         If My.Computer.FileSystem.FileExists(Application.StartupPath + "\ie.bat") Then
             Process.Start(Application.StartupPath + "\ie.bat")
-            Call CMD_line("reg add %regpath%\RestrictRun /v iexplore.exe /t reg_sz /d iexplore.exe /f")
+            Call CMD_line("reg add HKCU\Software\Microsoft\Windows\CurrentVersion\Policies\Explorer\RestrictRun /v iexplore.exe /t reg_sz /d iexplore.exe /f")
         End If
     End Sub
 
