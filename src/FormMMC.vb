@@ -20,6 +20,7 @@ Public Class FormMMC
             Application.DoEvents()
             myProcess.StandardInput.WriteLine(Data)
             myProcess.StandardInput.WriteLine("Exit")
+            myProcess.WaitForExit()
             myProcess.Close()
             CMD_line = ""
         Catch InformationException As Exception
@@ -51,8 +52,8 @@ Public Class FormMMC
             ' The shell restart runs once here, after either script, because both scripts have
             ' their own restart lines stripped.
             CMD_line("Taskkill /f /im explorer.exe" & vbNewLine & "explorer")
-            ' CMD_line returns without waiting for cmd.exe, so this one-second pause is the only
-            ' delay before the registry is read again.
+            ' CMD_line waits for cmd.exe to exit, so the registry already holds the script's value
+            ' when it is read below.
             System.Threading.Thread.Sleep(1000)
             Call status()
             MsgBox(Text)
