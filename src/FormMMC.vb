@@ -33,7 +33,7 @@ Public Class FormMMC
             If keyValue = 1 Then
                 ' A wrong code leaves the Try block, which skips the restart and the status
                 ' refresh; TopMost is still restored.
-                If InputBox("华辰", "验证") <> "3330" Then Exit Try
+                If InputBox("华辰", "验证") <> My.Settings.UnlockCode Then Exit Try
                 If My.Computer.FileSystem.FileExists(Application.StartupPath + "\dis_gp.bat") Then
                     ' Replace is case-sensitive, so only the lowercase text "explorer" is removed.
                     ' A "Policies\Explorer" key path in the script survives, but any other

@@ -19,6 +19,8 @@ Public Class FormMMCTests
     ReadOnly commandFiles As String() = Directory.GetFiles(AppDomain.CurrentDomain.BaseDirectory, "*.bat")
     Const AllowList As String = PolicyKey & "\RestrictRun"
     Const Restrictions As String = "Software\Policies\Microsoft\Internet Explorer\Restrictions"
+    ''' <summary>The program's My.Settings, where the unlock code is kept.</summary>
+    ReadOnly settings As Configuration.ApplicationSettingsBase = GetType(gpedit.FormMMC).Assembly.GetType("gpedit.My.MySettings").GetProperty("Default").GetValue(Nothing)
 
     Public Sub New()
         AddHandler dialogs.Tick, AddressOf AnswerDialogs
@@ -32,6 +34,7 @@ Public Class FormMMCTests
     Public Sub Dispose() Implements IDisposable.Dispose
         dialogs.Dispose()
         form.Dispose()
+        settings.Reload()
         For Each script In commandFiles
             File.Delete(Path.Combine(Application.StartupPath, Path.GetFileName(script)))
         Next
@@ -115,18 +118,21 @@ Public Class FormMMCTests
         Assert.True(Eventually(Function() Shells().Count = 1))
     End Sub
 
-    <Fact>
-    Public Sub UnlockRunsOnlyWithTheCode()
+    <Theory>
+    <InlineData(Nothing, "1234", "3330")>
+    <InlineData("2468", "3330", "2468")>
+    Public Sub UnlockRunsOnlyWithTheCode(configured As String, wrong As String, right As String)
+        If configured IsNot Nothing Then settings("UnlockCode") = configured
         SetRestrictRun(1)
         form.Show()
-        code = "1234"
+        code = wrong
         Click("ButtonLock")
         Assert.Equal(Of Object)(1, Read(PolicyKey, "RestrictRun"))
         Assert.Equal("当前状态:锁定", form.Text)
         Assert.Empty(messages)
         Assert.Empty(Shells())
 
-        code = "3330"
+        code = right
         Click("ButtonLock")
         Assert.Equal(Of Object)(0, Read(PolicyKey, "RestrictRun"))
         Assert.Equal("当前状态:未锁定", form.Text)

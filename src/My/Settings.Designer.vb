@@ -43,6 +43,15 @@ Namespace My
                 Return defaultInstance
             End Get
         End Property
+
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(), _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(), _
+         Global.System.Configuration.DefaultSettingValueAttribute("3330")> _
+        Public ReadOnly Property UnlockCode() As String
+            Get
+                Return CType(Me("UnlockCode"), String)
+            End Get
+        End Property
     End Class
 End Namespace
 
