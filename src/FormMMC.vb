@@ -23,11 +23,11 @@ Public Class FormMMC
             myProcess.WaitForExit()
             myProcess.Close()
             CMD_line = ""
-        Catch InformationException As Exception
+        Catch ex As Exception
             CMD_line = ""
         End Try
     End Function
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonLock.Click
+    Private Sub ButtonLock_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonLock.Click
         TopMost = False
         Try
             If keyValue = 1 Then
